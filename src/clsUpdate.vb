@@ -75,6 +75,7 @@ Public Class clsUpdate
                     retval = True
                 End If
             Loop
+            StreamReader.Close()
 
         Catch ex As Exception
             clsError.ShowError(ex)
