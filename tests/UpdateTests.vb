@@ -5,15 +5,18 @@ Public Class UpdateTests
 
     Private ReadOnly m_OldProxy As IWebProxy = WebRequest.DefaultWebProxy
     Private ReadOnly m_Server As VersionListServer
+    ' A version one build newer than AspectGuide's own, listed under its name.
+    Private ReadOnly m_OwnNext As String
 
     Public Sub New()
         Dim ver As Version = GetType(clsUpdate).Assembly.GetName().Version
+        m_OwnNext = String.Format("{0}.{1}.{2}", ver.Major, ver.Minor, ver.Build + 1)
         m_Server = New VersionListServer(String.Join(vbLf, {
             "Newer 2.1.0",
             "Numbers 1.10.0",
             "Skipped 3.0.0 extra",
             "Lonely",
-            String.Format("AspectGuide {0}.{1}.{2}", ver.Major, ver.Minor, ver.Build + 1)}))
+            "AspectGuide " & m_OwnNext}))
         WebRequest.DefaultWebProxy = New WebProxy(m_Server.Address)
     End Sub
 
@@ -40,8 +43,7 @@ Public Class UpdateTests
 
     <Fact>
     Public Sub CheckUpdateReadsTheAssemblysNameAndVersion()
-        Dim ver As Version = GetType(clsUpdate).Assembly.GetName().Version
-        Assert.Equal(String.Format("{0}.{1}.{2}", ver.Major, ver.Minor, ver.Build + 1), clsUpdate.CheckUpdate(GetType(clsUpdate).Assembly))
+        Assert.Equal(m_OwnNext, clsUpdate.CheckUpdate(GetType(clsUpdate).Assembly))
     End Sub
 
     <Fact>
