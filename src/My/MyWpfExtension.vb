@@ -93,8 +93,12 @@ Namespace My
                     End If
                     ' Marks T before its constructor runs so the check above can see the re-entry.
                     s_WindowBeingCreated.Add(GetType(T), Nothing)
-
-                    Return New T()
+                    Try
+                        Return New T()
+                    Finally
+                        ' Unmarks T once its constructor is done, so a later access can create it again.
+                        s_WindowBeingCreated.Remove(GetType(T))
+                    End Try
                 Else
                     Return Instance
                 End If
