@@ -11,9 +11,10 @@ Imports System.Windows
 Public Class clsSize
     Public Event FoundSize(ImgTop As Integer, ImgBottom As Integer, ImgLeft As Integer, ImgRight As Integer)
 
-    ' Used for defining area (pixel) to look at for color information.
-    Dim screenWidth As Integer = SystemParameters.PrimaryScreenWidth
-    Dim screenHeight As Integer = SystemParameters.PrimaryScreenHeight
+    ' Used for defining area (pixel) to look at for color information. GetSystemMetrics gives the
+    ' primary screen in pixels (SM_CXSCREEN 0, SM_CYSCREEN 1), the units BitBlt reads at any scaling.
+    Dim screenWidth As Integer = GetSystemMetrics(0)
+    Dim screenHeight As Integer = GetSystemMetrics(1)
     ''' <summary>
     ''' Integer division gives the centre: a 1920 by 1080 screen yields midHorz 960 and midVert 540.
     ''' </summary>
@@ -36,6 +37,7 @@ Public Class clsSize
         ByVal dwRop As Integer _
     ) _
     As Integer
+    Public Declare Auto Function GetSystemMetrics Lib "user32.dll" (ByVal nIndex As Integer) As Integer
 
     Public Function GetColorAt(x As Integer, y As Integer) As Drawing.Color
         Dim location As New Drawing.Point(x, y)
@@ -120,7 +122,7 @@ Public Class clsSize
             End If
 
             ' If we never find a borderline, use the topmost.
-            If TmpY <= 10 Then
+            If TmpY <= clsSettings.BigStep Then
                 RetVal = TmpY
                 Exit For
             End If
