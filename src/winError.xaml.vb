@@ -43,7 +43,7 @@ Public Class winError
         Try
             Dim strTo As String = "support@aspectguide.example"
             Dim strSubject As String = String.Format("Error in {0}", txtProgram.Text)
-            Dim strBody As String = String.Format("{0} ver. {1}%0D%0ATime: {2}%0D%0AOS: {3}%0D%0A%0D%0A{4}", txtProgram.Text, txtVersion.Text, txtTime.Text, txtOS.Text, txtError.Text.Replace(ControlChars.CrLf, "%0D%0A"))
+            Dim strBody As String = String.Format("{0} ver. {1}%0D%0ATime: {2}%0D%0AOS: {3}%0D%0A%0D%0A{4}", txtProgram.Text, txtVersion.Text, txtTime.Text, txtOS.Text, txtError.Text.Replace(ControlChars.Lf, "%0D%0A"))
             ' Subject and body travel inside a mailto URI, so line breaks are written as %0D%0A.
             Process.Start(String.Format("mailto:{0}?subject={1}&body={2}", strTo, strSubject, strBody))
         Catch ex As Exception
