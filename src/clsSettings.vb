@@ -39,13 +39,14 @@ Public Class clsSettings
     Public Shared Sub Load()
         Try
             ' Opens read-only and gives Nothing when the key does not exist, leaving the defaults.
-            Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey(cMainKey)
-            If Not key Is Nothing Then
-                ' A stored value CInt cannot convert raises an error here, and BigStep is then
-                ' left unread.
-                m_BlackLevel = CInt(key.GetValue("BlackLevel", cBlackLevel))
-                m_BigStep = CInt(key.GetValue("BigStep", cBigStep))
-            End If
+            Using key As RegistryKey = Registry.CurrentUser.OpenSubKey(cMainKey)
+                If Not key Is Nothing Then
+                    ' A stored value CInt cannot convert raises an error here, and BigStep is then
+                    ' left unread.
+                    m_BlackLevel = CInt(key.GetValue("BlackLevel", cBlackLevel))
+                    m_BigStep = CInt(key.GetValue("BigStep", cBigStep))
+                End If
+            End Using
         Catch ex As Exception
             clsError.ShowError(ex)
         End Try
@@ -54,9 +55,10 @@ Public Class clsSettings
     Public Shared Sub Save()
         Try
             ' Opens the key or creates it; both values are written as 32-bit DWORDs.
-            Dim key As RegistryKey = Registry.CurrentUser.CreateSubKey(cMainKey)
-            key.SetValue("BlackLevel", m_BlackLevel, RegistryValueKind.DWord)
-            key.SetValue("BigStep", m_BigStep, RegistryValueKind.DWord)
+            Using key As RegistryKey = Registry.CurrentUser.CreateSubKey(cMainKey)
+                key.SetValue("BlackLevel", m_BlackLevel, RegistryValueKind.DWord)
+                key.SetValue("BigStep", m_BigStep, RegistryValueKind.DWord)
+            End Using
         Catch ex As Exception
             clsError.ShowError(ex)
         End Try

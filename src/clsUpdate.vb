@@ -55,27 +55,29 @@ Public Class clsUpdate
 
         Try
             dict = New Dictionary(Of String, String)
-            Dim wc As New WebClient
-            Dim TextStream As Stream
+            Using wc As New WebClient
+                Dim TextStream As Stream
 
-            Try
-                wc.Headers.Add("User-Agent: Other")
-                TextStream = wc.OpenRead(VersionFile)
-            Catch ex As Exception
-                Return False
-            End Try
+                Try
+                    wc.Headers.Add("User-Agent: Other")
+                    TextStream = wc.OpenRead(VersionFile)
+                Catch ex As Exception
+                    Return False
+                End Try
 
-            Dim StreamReader As New IO.StreamReader(TextStream)
+                ' Disposing the reader also closes the response stream, on every path.
+                Using StreamReader As New IO.StreamReader(TextStream)
 
-            Dim programarray() As String
-            Do While StreamReader.Peek() >= 0
-                programarray = StreamReader.ReadLine().Split()
-                If programarray.Count = 2 Then
-                    dict.Add(programarray(0), programarray(1))
-                    retval = True
-                End If
-            Loop
-            StreamReader.Close()
+                    Dim programarray() As String
+                    Do While StreamReader.Peek() >= 0
+                        programarray = StreamReader.ReadLine().Split()
+                        If programarray.Count = 2 Then
+                            dict.Add(programarray(0), programarray(1))
+                            retval = True
+                        End If
+                    Loop
+                End Using
+            End Using
 
         Catch ex As Exception
             clsError.ShowError(ex)
