@@ -1,5 +1,3 @@
-Imports System.Windows
-
 ''' <summary>
 ''' Class used for determining the size of object within an image.
 ''' </summary>
