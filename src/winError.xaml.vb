@@ -19,7 +19,7 @@ Public Class winError
     Private Sub winError_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Loaded
         Dim ai As Microsoft.VisualBasic.ApplicationServices.AssemblyInfo = My.Application.Info
         txtProgram.Text = ai.ProductName
-        txtVersion.Text = String.Format("{0}.{1}.{2}", ai.Version.Major, ai.Version.Minor, ai.[Version].Build)
+        txtVersion.Text = String.Format("{0}.{1}.{2}", ai.Version.Major, ai.Version.Minor, ai.Version.Build)
         ai = Nothing
         txtTime.Text = Now.ToShortDateString & " " & Now.ToLongTimeString
         txtOS.Text = My.Computer.Info.OSFullName
