@@ -1,11 +1,10 @@
 ''' <summary>
 ''' Class used for determining the size of object within an image.
 ''' </summary>
-''' <remarks></remarks>
-''' <summary>
+''' <remarks>
 ''' Samples single screen pixels along the middle row and column, moving outward from the screen
 ''' centre, and reports the four borders through FoundSize.
-''' </summary>
+''' </remarks>
 Public Class clsSize
     Public Event FoundSize(ImgTop As Integer, ImgBottom As Integer, ImgLeft As Integer, ImgRight As Integer)
 
